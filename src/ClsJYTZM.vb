@@ -587,7 +587,7 @@ Partial Public Class ClsJYTZM
         mudtKey = key
 
         'データ削除SQL作成
-        Me.subMakeSQL_Delete_M(False, Nothing)
+        Me.subMakeSQL_Delete_M(False, New Data_M())
 
         Return FncSQL_Write_Exec_No()
     End Function
