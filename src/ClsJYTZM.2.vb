@@ -643,7 +643,7 @@ Partial Public Class ClsJYTZM
 
         '複数行Read
 
-        If fncSQL_Read_Exec() = True Then
+        If fncSQL_Read_Exec() = True AndAlso mdrdMate.Read() Then
             ' Only the first row read is used. With no row, 0 is returned.
             FncSEQ_SIIRE_ALL_Check = CInt(mdrdMate!EDATE)
 

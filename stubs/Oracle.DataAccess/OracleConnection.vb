@@ -8,6 +8,7 @@ Public Class OracleConnection
     Shared Sub New()
         ' Oracle's functions that SQLite lacks are known to every connection opened after this.
         SqliteFunction.RegisterFunction(GetType(NvlFunction))
+        SqliteFunction.RegisterFunction(GetType(DecodeFunction))
     End Sub
 
     Public Property ConnectionString As String
