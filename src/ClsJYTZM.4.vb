@@ -352,7 +352,7 @@ Partial Public Class ClsJYTZM
         ' MEMO, KOMENTO and DELGO are constant columns, so the caller's grid gets fixed columns
         ' without a schema change. DELGO starts at 1 here, but at 0 in FncJYTZM_F7202MK_Get_Hacyu.
         mstrSQL = mstrSQL & "  ,'入力'  AS MEMO  "
-        mstrSQL = mstrSQL & "  ,' ' 　　AS KOMENTO "
+        mstrSQL = mstrSQL & "  ,' '   AS KOMENTO "
         '// 行
         mstrSQL = mstrSQL & "  ,NVL(A.GYO     ,0 )   AS GYO  "
         '// 削除チェック
