@@ -368,7 +368,7 @@ Partial Public Class ClsJYTZM
             mobjcommDB.psbログ出力ERR(C_PGMID, strSQL, Nothing)
             FncSQL_DataTable_EXEC = -1
         End Try
-        mdrdMate.Close()
+        If Not (mdrdMate Is Nothing) Then mdrdMate.Close()
     End Function
     Public Function FncSQL_DataTable_EXEC_ADD(ByVal strSQL As String, ByRef dtbJYTZM As DataTable) As Integer
         Try
@@ -387,7 +387,7 @@ Partial Public Class ClsJYTZM
             mobjcommDB.psbログ出力ERR(C_PGMID, strSQL, Nothing)
             FncSQL_DataTable_EXEC_ADD = -1
         End Try
-        mdrdMate.Close()
+        If Not (mdrdMate Is Nothing) Then mdrdMate.Close()
     End Function
     ''' ----------------------------------------------------------------
     ''' <summary>
