@@ -2,8 +2,6 @@ Imports Xunit
 Imports Data_M = clsJYTZM.ClsJYTZM.Data_M
 
 Public Class ListTests
-    Private Shared ReadOnly Today As Integer = CInt(Now.ToString("yyyyMMdd"))
-
     <Fact>
     Public Sub F7205MKListsShippedLinesUntilPosted()
         Dim obj = Open(Masters)

@@ -2,8 +2,6 @@ Imports Xunit
 Imports Data_M = clsJYTZM.ClsJYTZM.Data_M
 
 Public Class ShippingTests
-    Private Shared ReadOnly Today As Integer = CInt(Now.ToString("yyyyMMdd"))
-
     <Fact>
     Public Sub ShippingRequestsAreListedUntilSent()
         Dim obj = Open(Masters)

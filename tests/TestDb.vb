@@ -5,6 +5,8 @@ Imports System.IO
 Friend Module TestDb
     Friend ReadOnly Slip As New ClsJYTZM.Data_Key With {.intKAISYA = 1, .intS_DATE = 20261215, .intTENPO = 10, .intSEQ = 1}
 
+    Friend ReadOnly Today As Integer = CInt(Now.ToString("yyyyMMdd"))
+
     ' Master rows shared by the tests; KYAKU, CCD and JAN 999 have none.
     Friend Const Masters As String =
         "INSERT INTO KMF (KAISYA, CCD, NM, NM2, ZIPCD, ADDR1, ADDR2, ADDR3, BKKUBN, SKUBN1) VALUES (1, 100, '客A', '客A様', '100-0001', '東京都', '千代田区', '1-1', 1, 5);" &
