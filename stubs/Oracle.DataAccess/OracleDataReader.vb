@@ -20,12 +20,14 @@ Public Class OracleDataReader
 
         Dim table As New DataTable()
         For i = 0 To rdr.FieldCount - 1
+            ' A name that stands twice gets a number, as DataTable.Load gives it.
             Dim name = rdr.GetName(i)
             Dim suffix = 0
-            While table.Columns.Contains(name & If(suffix = 0, "", CStr(suffix)))
+            While table.Columns.Contains(name)
                 suffix += 1
+                name = rdr.GetName(i) & suffix
             End While
-            table.Columns.Add(name & If(suffix = 0, "", CStr(suffix)), ColumnType(rows, i, rdr.GetDataTypeName(i)))
+            table.Columns.Add(name, ColumnType(rows, i, rdr.GetDataTypeName(i)))
         Next
         For Each values In rows
             table.Rows.Add(values.Select(Function(v, i) ToColumnType(v, table.Columns(i).DataType)).ToArray())

@@ -49,10 +49,10 @@ Friend Module OracleSql
         Dim strFrom = String.Join(",", items.Where(Function(t) placed.Contains(aliasOf(t))))
         Dim pending = items.Where(Function(t) Not placed.Contains(aliasOf(t))).ToList()
         While pending.Count > 0
-            ' A table is joined once every outer table its conditions name is in place.
-            Dim strItem = pending.FirstOrDefault(Function(t) joins(aliasOf(t)).All(
-                Function(c) Regex.Matches(c, "(\w+)\s*\.").Cast(Of Match)().All(
-                    Function(r) placed.Contains(r.Groups(1).Value) OrElse Not joins.ContainsKey(r.Groups(1).Value) OrElse r.Groups(1).Value = aliasOf(t))))
+            ' A table is joined once every other outer table its conditions name is in place.
+            Dim strItem = pending.FirstOrDefault(Function(t) joins(aliasOf(t)).
+                SelectMany(Function(c) Regex.Matches(c, "(\w+)\s*\.").Cast(Of Match)().Select(Function(r) r.Groups(1).Value)).
+                All(Function(a) placed.Contains(a) OrElse Not joins.ContainsKey(a) OrElse String.Equals(a, aliasOf(t), StringComparison.OrdinalIgnoreCase)))
             If strItem Is Nothing Then strItem = pending(0)
             strFrom &= " LEFT JOIN " & strItem & " ON " & String.Join(" AND ", joins(aliasOf(strItem)))
             placed.Add(aliasOf(strItem))
@@ -66,12 +66,14 @@ Friend Module OracleSql
     ' The conditions joined by AND at the top of a WHERE; the AND of a BETWEEN stays inside its condition.
     Private Function Conditions(ByVal strWhere As String) As List(Of String)
         Dim result As New List(Of String)
+        Dim blnBetween = False
         For Each strPart In SplitTop(strWhere, "\bAND\b")
-            If result.Count > 0 AndAlso FindTop(result.Last(), "\bBETWEEN\b", 0) >= 0 AndAlso
-               Regex.Matches(result.Last(), "\bAND\b", RegexOptions.IgnoreCase).Count = 0 Then
+            If blnBetween Then
                 result(result.Count - 1) &= " AND " & strPart
+                blnBetween = False
             Else
                 result.Add(strPart)
+                blnBetween = FindTop(strPart, "\bBETWEEN\b", 0) >= 0
             End If
         Next
         Return result
