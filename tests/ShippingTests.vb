@@ -78,6 +78,21 @@ Public Class ShippingTests
     End Sub
 
     <Fact>
+    Public Sub ShippingListAddsRowsAfterAnEmptyQuery()
+        Dim obj = Open(Masters)
+        Add(obj, Slip, New Data_M With {.intGYO = 2, .lngKYAKU = 100, .lngJAN = 4901, .intSIIRE = 300, .decKOSU = 1, .intHDATE = 20261216})
+        obj.mintTenpoFrom = 0 : obj.mintTenpoTo = 9999
+        obj.mlngKyakuFrom = 0 : obj.mlngKyakuTo = 9999
+        obj.mlngJanFrom = 0 : obj.mlngJanTo = 9999999999999
+        obj.mintSiireFrom = 0 : obj.mintSiireTo = 999
+        Dim dt As New DataTable()
+
+        obj.mblnFlag1 = True : obj.mblnFlag2 = True
+        Assert.True(obj.Fnc出荷取得_F1407MK(dt))
+        Assert.Equal({"2", "商品A"}, {CStr(dt.Rows(0)("GYO")), dt.Rows(0)("NAME")})
+    End Sub
+
+    <Fact>
     Public Sub RequestSentSetsSendFlagAndTaxShare()
         Dim obj = Open()
         Add(obj, Slip, Line(1), Line(2))

@@ -1,6 +1,8 @@
 ' Stand-in for ODP.NET's OracleDataReader. It holds every row of the result, read from SQLite
 ' when the command ran, typed as ODP.NET gives them: a number as Decimal (a column that holds
 ' 3 in one row and 1.5 in another gives both as Decimal), text as String, null as DBNull.
+' A column that neither a row nor a declared type shows (an expression with no rows, or only
+' nulls) is Object, so that a table loaded from it takes any later value.
 ' The rows have no keys or constraints, so a DataTable loaded from it gets none.
 Imports System.Data.Common
 Imports Mono.Data.Sqlite
@@ -35,10 +37,12 @@ Public Class OracleDataReader
         mrdrRows = table.CreateDataReader()
     End Sub
 
-    ' Text wherever a row holds text; else a number, or the declared type where every row is null.
+    ' Text wherever a row holds text; else a number, or the declared type where every row is null,
+    ' or Object where SQLite declares none.
     Private Shared Function ColumnType(rows As List(Of Object()), i As Integer, declared As String) As Type
         If rows.Any(Function(v) TypeOf v(i) Is String) Then Return GetType(String)
         If rows.Any(Function(v) Not Convert.IsDBNull(v(i))) Then Return GetType(Decimal)
+        If declared = "" Then Return GetType(Object)
         Return If(declared.ToUpperInvariant().Contains("CHAR"), GetType(String), GetType(Decimal))
     End Function
 
