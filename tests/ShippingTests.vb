@@ -2,6 +2,14 @@ Imports Xunit
 Imports Data_M = clsJYTZM.ClsJYTZM.Data_M
 
 Public Class ShippingTests
+    ' Opens the store, customer, JAN and supplier ranges of the shipping screens to every value.
+    Private Shared Sub OpenRanges(obj As ClsJYTZM)
+        obj.mintTenpoFrom = 0 : obj.mintTenpoTo = 9999
+        obj.mlngKyakuFrom = 0 : obj.mlngKyakuTo = 9999
+        obj.mlngJanFrom = 0 : obj.mlngJanTo = 9999999999999
+        obj.mintSiireFrom = 0 : obj.mintSiireTo = 999
+    End Sub
+
     <Fact>
     Public Sub ShippingRequestsAreListedUntilSent()
         Dim obj = Open(Masters)
@@ -35,10 +43,7 @@ Public Class ShippingTests
             New Data_M With {.intGYO = 1, .intKUBN = 1, .lngKYAKU = 100, .lngCCD = 200, .lngJAN = 4901, .intEDATE = 20261220},
             New Data_M With {.intGYO = 2, .intKUBN = 1, .lngKYAKU = 100, .lngCCD = 200, .lngJAN = 999, .intEDATE = 20261220},
             New Data_M With {.intGYO = 3, .intKUBN = 1, .lngKYAKU = 999, .lngCCD = 100, .lngJAN = 4901, .intEDATE = 20261220, .intSENDFLAG = 1})
-        obj.mintTenpoFrom = 0 : obj.mintTenpoTo = 9999
-        obj.mlngKyakuFrom = 0 : obj.mlngKyakuTo = 9999
-        obj.mlngJanFrom = 0 : obj.mlngJanTo = 9999999999999
-        obj.mintSiireFrom = 0 : obj.mintSiireTo = 999
+        OpenRanges(obj)
         Dim dt As New DataTable()
 
         Assert.True(obj.Fnc出荷取得_F1405MK(dt))
@@ -59,10 +64,7 @@ Public Class ShippingTests
             New Data_M With {.intGYO = 1, .lngKYAKU = 100, .lngJAN = 4901, .intSIIRE = 300, .decKOSU = 1},
             New Data_M With {.intGYO = 2, .lngKYAKU = 100, .lngJAN = 4901, .intSIIRE = 300, .decKOSU = 1, .intHDATE = 20261216},
             New Data_M With {.intGYO = 3, .lngKYAKU = 999, .lngJAN = 999, .intSIIRE = 999, .decKOSU = 1, .intHDATE = 20261216, .intEDATE = 20261217})
-        obj.mintTenpoFrom = 0 : obj.mintTenpoTo = 9999
-        obj.mlngKyakuFrom = 0 : obj.mlngKyakuTo = 9999
-        obj.mlngJanFrom = 0 : obj.mlngJanTo = 9999999999999
-        obj.mintSiireFrom = 0 : obj.mintSiireTo = 999
+        OpenRanges(obj)
         Dim dt As New DataTable()
 
         obj.mblnFlag1 = True : obj.mblnFlag2 = True : obj.mblnFlag3 = True
@@ -81,10 +83,7 @@ Public Class ShippingTests
     Public Sub ShippingListAddsRowsAfterAnEmptyQuery()
         Dim obj = Open(Masters)
         Add(obj, Slip, New Data_M With {.intGYO = 2, .lngKYAKU = 100, .lngJAN = 4901, .intSIIRE = 300, .decKOSU = 1, .intHDATE = 20261216})
-        obj.mintTenpoFrom = 0 : obj.mintTenpoTo = 9999
-        obj.mlngKyakuFrom = 0 : obj.mlngKyakuTo = 9999
-        obj.mlngJanFrom = 0 : obj.mlngJanTo = 9999999999999
-        obj.mintSiireFrom = 0 : obj.mintSiireTo = 999
+        OpenRanges(obj)
         Dim dt As New DataTable()
 
         obj.mblnFlag1 = True : obj.mblnFlag2 = True
