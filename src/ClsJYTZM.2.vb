@@ -635,22 +635,21 @@ Partial Public Class ClsJYTZM
         mstrSQL = mstrSQL & "   AND BGYO   =  0 "
         mstrSQL = mstrSQL & "   AND DELDATE = 0 "
         mstrSQL = mstrSQL & "   AND S_DATE = " & mudtKey.intS_DATE
+        mstrSQL = mstrSQL & "   AND TENPO  = " & mudtKey.intTENPO
         mstrSQL = mstrSQL & "   AND SEQ    = " & mudtKey.intSEQ
         mstrSQL = mstrSQL & "   AND SENDFLAG = 0 "
-        ' WHERE has no TENPO, so this can give one row per store for the same S_DATE and SEQ. With
-        ' no ORDER BY, which row comes first is not fixed.
         mstrSQL = mstrSQL & " GROUP BY S_DATE , TENPO , SEQ "
 
         '複数行Read
 
         If fncSQL_Read_Exec() = True AndAlso mdrdMate.Read() Then
-            ' Only the first row read is used. With no row, 0 is returned.
+            ' The key fixes one slip, so there is at most one row. With no row, 0 is returned.
             FncSEQ_SIIRE_ALL_Check = CInt(mdrdMate!EDATE)
 
 
         End If
 
-        mdrdMate.Close()
+        If Not (mdrdMate Is Nothing) Then mdrdMate.Close()
 
     End Function
     '******************************************************************************

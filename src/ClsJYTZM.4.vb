@@ -48,11 +48,11 @@ Partial Public Class ClsJYTZM
         mstrSQL = mstrSQL & "   GROUP BY Y.TENPO ,Y.JAN "
         mstrSQL = mstrSQL & " ) Z "
         mstrSQL = mstrSQL & "   WHERE "
-        mstrSQL = mstrSQL & "       A.KAISYA = " & mintKaisya
-        mstrSQL = mstrSQL & "   AND A.BGYO   =  0 "
-        mstrSQL = mstrSQL & "   AND A.DELDATE= 0 "
-        mstrSQL = mstrSQL & "   AND A.UDATE  = 0 "
-        mstrSQL = mstrSQL & "   AND A.EDATE > 0 "    '//確定済み 
+        mstrSQL = mstrSQL & "       A.KAISYA(+) = " & mintKaisya
+        mstrSQL = mstrSQL & "   AND A.BGYO(+)   =  0 "
+        mstrSQL = mstrSQL & "   AND A.DELDATE(+)= 0 "
+        mstrSQL = mstrSQL & "   AND A.UDATE(+)  = 0 "
+        mstrSQL = mstrSQL & "   AND A.EDATE(+) > 0 "    '//確定済み 
 
         ' Pairs are matched on store and JAN only. The outer sum covers every confirmed line for
         ' that pair, not only lines inside the supplier, department or group ranges.
@@ -472,7 +472,7 @@ Partial Public Class ClsJYTZM
         Else
             FncF7202MK_Denp_Count = -1
         End If
-        mdrdMate.Close()
+        If Not (mdrdMate Is Nothing) Then mdrdMate.Close()
 
     End Function
     ''' <summary>
@@ -516,7 +516,7 @@ Partial Public Class ClsJYTZM
         Else
             FncF7202MK_Denp_Get = False
         End If
-        mdrdMate.Close()
+        If Not (mdrdMate Is Nothing) Then mdrdMate.Close()
 
     End Function
     ''' <summary>

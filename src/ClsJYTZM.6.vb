@@ -266,7 +266,7 @@ Partial Public Class ClsJYTZM
             FncJYTZM_Data_Get = False
         End If
 
-        mdrdMate.Close()
+        If Not (mdrdMate Is Nothing) Then mdrdMate.Close()
 
     End Function
 
@@ -313,7 +313,7 @@ Partial Public Class ClsJYTZM
             FncJYTZMLast_Gyo_Get = False
 
         End If
-        mdrdMate.Close()
+        If Not (mdrdMate Is Nothing) Then mdrdMate.Close()
 
     End Function
 

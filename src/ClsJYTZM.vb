@@ -710,7 +710,7 @@ Partial Public Class ClsJYTZM
         Else
             FncJYTZM_Check = -1
         End If
-        mdrdMate.Close()
+        If Not (mdrdMate Is Nothing) Then mdrdMate.Close()
 
     End Function
 

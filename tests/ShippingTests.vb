@@ -27,6 +27,9 @@ Public Class ShippingTests
         Assert.Equal({1D, 2D}, rows.Select(Function(r) CDec(r("GYO"))))
         Assert.Equal({"発注元B", "商品A", "客A", "1200"}, {rows(0)("CNM"), rows(0)("JNM"), rows(0)("KNM"), CStr(rows(0)("DKIN"))})
         Assert.Equal({" ", " "}, {rows(1)("JNM"), rows(1)("KNM")})
+        ' Another store's slip with the same date and SEQ does not count.
+        Dim udtOtherStore = Slip : udtOtherStore.intTENPO = 5
+        Add(obj, udtOtherStore, New Data_M With {.intGYO = 1, .intKUBN = 2, .intEDATE = 20261201})
         Assert.Equal(20261218, obj.FncSEQ_SIIRE_ALL_Check())
 
         obj.mudtKey.intGyo = 2
@@ -145,7 +148,7 @@ Public Class ShippingTests
         Dim dt As New DataTable()
 
         Assert.True(obj.Fnc確定数量取得(dt))
-        Assert.Equal(1, dt.Rows.Count)
-        Assert.Equal({10D, 4901D, 5D}, {CDec(dt.Rows(0)("TENPO")), CDec(dt.Rows(0)("JAN")), CDec(dt.Rows(0)("KOSU"))})
+        ' JAN 999 has no confirmed line and shows 0.
+        Assert.Equal({"10 999 0", "10 4901 5"}, dt.Select("", "JAN").Select(Function(r) CDec(r("TENPO")) & " " & CDec(r("JAN")) & " " & CDec(r("KOSU"))))
     End Sub
 End Class

@@ -162,5 +162,14 @@ Public Class SlipMaintenanceTests
         Assert.False(obj.Insert(Slip, Line(1)))
         Assert.Equal(0L, Scalar(obj, "SELECT COUNT(*) FROM JYTZM"))
         Assert.Contains("ERR clsJYTZM  INSERT INTO JYTZM", Log(obj))
+
+        ' Still no reader was ever opened on this instance: each read reports its failure.
+        Exec(obj, "DROP TABLE JYTZM")
+        Assert.Equal(-1, obj.FncJYTZM_Check())
+        Assert.Equal(-1, obj.FncF7202MK_Denp_Count())
+        Assert.False(obj.FncF7202MK_Denp_Get())
+        Assert.False(obj.FncJYTZM_DATA_Get_Main())
+        Assert.False(obj.FncJYTZMLast_Gyo_Get())
+        Assert.Equal(0, obj.FncSEQ_SIIRE_ALL_Check())
     End Sub
 End Class
