@@ -436,15 +436,16 @@ Partial Public Class ClsJYTZM
         mstrSQL = mstrSQL & "  DEDATE  = " & CInt(Row("DEDATE"))
         mstrSQL = mstrSQL & " ,MIXANBN = " & CInt(Row("TADATE"))
         If CInt(Row("DELGO")) = 1 Then
-            ' Each Format(Now, ...) reads the clock on its own. Around midnight the date and time
-            ' columns can come from different days. yyyyMMdd is eight digits and fits in Integer.
+            ' Format(Now, ...) reads the clock on its own. Around midnight DCSVDATE can come from
+            ' another day than KOSDATE. yyyyMMdd is eight digits and fits in Integer.
             mstrSQL = mstrSQL & " ,DCSVDATE = " & CInt(Format(Now, "yyyyMMdd"))
             mstrSQL = mstrSQL & " ,ENDFLAG = 1 "
         End If
 
         mstrSQL = mstrSQL & " ,HENDATE = " & Format(Now, "yyyyMMdd")
-        mstrSQL = mstrSQL & " ,KOSDATE = " & Format(Now, "yyyyMMdd")
-        mstrSQL = mstrSQL & " ,KOSTIME = " & Format(Now, "HHmmss")
+        Dim dtmNow As Date = Now
+        mstrSQL = mstrSQL & " ,KOSDATE = " & Format(dtmNow, "yyyyMMdd")
+        mstrSQL = mstrSQL & " ,KOSTIME = " & Format(dtmNow, "HHmmss")
         ' PGMID is the only text value. Its quotes are doubled so it stays inside the SQL literal.
         mstrSQL = mstrSQL & " ,PGMID   = '" & Replace(mstrPGMID, "'", "''") & "'"
         mstrSQL = mstrSQL & " ,TNMTNO  = " & mintTNMTNO
@@ -593,8 +594,9 @@ Partial Public Class ClsJYTZM
         mstrSQL = mstrSQL & "  SENDFLAG = 1 "
 
         mstrSQL = mstrSQL & " ,HENDATE = " & Format(Now, "yyyyMMdd")
-        mstrSQL = mstrSQL & " ,KOSDATE = " & Format(Now, "yyyyMMdd")
-        mstrSQL = mstrSQL & " ,KOSTIME = " & Format(Now, "HHmmss")
+        Dim dtmNow As Date = Now
+        mstrSQL = mstrSQL & " ,KOSDATE = " & Format(dtmNow, "yyyyMMdd")
+        mstrSQL = mstrSQL & " ,KOSTIME = " & Format(dtmNow, "HHmmss")
         mstrSQL = mstrSQL & " ,PGMID   = '" & Replace(mstrPGMID, "'", "''") & "'"
         mstrSQL = mstrSQL & " ,TNMTNO  = " & mintTNMTNO
 

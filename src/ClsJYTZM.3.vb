@@ -377,8 +377,9 @@ Partial Public Class ClsJYTZM
 
         mstrSQL = ""
         mstrSQL = mstrSQL & " UPDATE JYTZM SET "
-        mstrSQL = mstrSQL & "  KOSDATE = " & Format(Now, "yyyyMMdd")        '更新日付
-        mstrSQL = mstrSQL & " ,KOSTIME = " & Format(Now, "HHmmss")          '更新時間
+        Dim dtmNow As Date = Now
+        mstrSQL = mstrSQL & "  KOSDATE = " & Format(dtmNow, "yyyyMMdd")        '更新日付
+        mstrSQL = mstrSQL & " ,KOSTIME = " & Format(dtmNow, "HHmmss")          '更新時間
         mstrSQL = mstrSQL & " ,TNMTNO  = " & mintTNMTNO                     'ターミナルＩＤ
         ' Single quotes are doubled so the program ID stays one SQL string literal.
         mstrSQL = mstrSQL & " ,PGMID   = '" & Replace(mstrPGMID, "'", "''") & "'"               'プログラムＩＤ
@@ -596,8 +597,9 @@ Partial Public Class ClsJYTZM
             mstrSQL = mstrSQL & " ,SIIRE = " & gintSiire
         End If
         mstrSQL = mstrSQL & " ,HENDATE = " & Format(Now, "yyyyMMdd")        '変更日付
-        mstrSQL = mstrSQL & " ,KOSDATE = " & Format(Now, "yyyyMMdd")        '更新日付
-        mstrSQL = mstrSQL & " ,KOSTIME = " & Format(Now, "HHmmss")          '更新時間
+        Dim dtmNow As Date = Now
+        mstrSQL = mstrSQL & " ,KOSDATE = " & Format(dtmNow, "yyyyMMdd")        '更新日付
+        mstrSQL = mstrSQL & " ,KOSTIME = " & Format(dtmNow, "HHmmss")          '更新時間
         mstrSQL = mstrSQL & " ,TNMTNO     = " & mintTNMTNO                  'ターミナルＩＤ
         mstrSQL = mstrSQL & " ,PGMID      = '" & Replace(mstrPGMID, "'", "''") & "'"            'プログラムＩＤ
         ' The three delivery fields are always written, so gintHDATE, gintHADENP and gintHAGYO

@@ -305,8 +305,9 @@ Partial Public Class ClsJYTZM
         mstrSQL = mstrSQL & " ,DCSVDATE = " & CStr(CInt(Format(Now, "yyyyMMdd")))    '発注データ作成日付 
         mstrSQL = mstrSQL & " ,KOSU     = 0 "
         mstrSQL = mstrSQL & " ,HENDATE = " & Format(Now, "yyyyMMdd")
-        mstrSQL = mstrSQL & " ,KOSDATE = " & Format(Now, "yyyyMMdd")
-        mstrSQL = mstrSQL & " ,KOSTIME = " & Format(Now, "HHmmss")
+        Dim dtmNow As Date = Now
+        mstrSQL = mstrSQL & " ,KOSDATE = " & Format(dtmNow, "yyyyMMdd")
+        mstrSQL = mstrSQL & " ,KOSTIME = " & Format(dtmNow, "HHmmss")
         ' Single quotes in the program ID are doubled, so the value stays one SQL string literal.
         mstrSQL = mstrSQL & " ,PGMID   = '" & Replace(mstrPGMID, "'", "''") & "'"
         mstrSQL = mstrSQL & " ,TNMTNO  = " & CStr(mintTNMTNO)
@@ -415,8 +416,9 @@ Partial Public Class ClsJYTZM
         mstrSQL = mstrSQL & " NCSVDATE = " & CStr(intDDate)
         mstrSQL = mstrSQL & " ,NODATE = " & CStr(intNODate)
         mstrSQL = mstrSQL & " ,HENDATE = " & Format(Now, "yyyyMMdd")
-        mstrSQL = mstrSQL & " ,KOSDATE = " & Format(Now, "yyyyMMdd")
-        mstrSQL = mstrSQL & " ,KOSTIME = " & Format(Now, "HHmmss")
+        Dim dtmNow As Date = Now
+        mstrSQL = mstrSQL & " ,KOSDATE = " & Format(dtmNow, "yyyyMMdd")
+        mstrSQL = mstrSQL & " ,KOSTIME = " & Format(dtmNow, "HHmmss")
         mstrSQL = mstrSQL & " ,PGMID   = '" & Replace(mstrPGMID, "'", "''") & "'"
         mstrSQL = mstrSQL & " ,TNMTNO  = " & CStr(mintTNMTNO)
         mstrSQL = mstrSQL & " WHERE "

@@ -123,8 +123,9 @@ Partial Public Class ClsJYTZM
         mstrSQL = mstrSQL & "  NODATE = " & intDDate
         'パラメータ.入荷日
         mstrSQL = mstrSQL & " ,HENDATE = " & Format(Now, "yyyyMMdd")
-        mstrSQL = mstrSQL & " ,KOSDATE = " & Format(Now, "yyyyMMdd")   '更新日付
-        mstrSQL = mstrSQL & " ,KOSTIME = " & Format(Now, "HHmmss")      '更新時間
+        Dim dtmNow As Date = Now
+        mstrSQL = mstrSQL & " ,KOSDATE = " & Format(dtmNow, "yyyyMMdd")   '更新日付
+        mstrSQL = mstrSQL & " ,KOSTIME = " & Format(dtmNow, "HHmmss")      '更新時間
         ' Doubling quotes keeps a PGMID that contains an apostrophe as one string literal.
         mstrSQL = mstrSQL & " ,PGMID   = '" & Replace(mstrPGMID, "'", "''") & "'"
         mstrSQL = mstrSQL & " ,TNMTNO  = " & mintTNMTNO                           'パラメータ.担当ＣＤ
@@ -165,8 +166,9 @@ Partial Public Class ClsJYTZM
         ' The line is kept and marked with a deletion date rather than removed.
         mstrSQL = mstrSQL & "  DELDATE = " & Format(Now, "yyyyMMdd") '削除日付
         mstrSQL = mstrSQL & " ,HENDATE = " & Format(Now, "yyyyMMdd") '変更日付
-        mstrSQL = mstrSQL & " ,KOSDATE = " & Format(Now, "yyyyMMdd") '更新日付
-        mstrSQL = mstrSQL & " ,KOSTIME = " & Format(Now, "HHmmss")   '更新時間
+        Dim dtmNow As Date = Now
+        mstrSQL = mstrSQL & " ,KOSDATE = " & Format(dtmNow, "yyyyMMdd") '更新日付
+        mstrSQL = mstrSQL & " ,KOSTIME = " & Format(dtmNow, "HHmmss")   '更新時間
         mstrSQL = mstrSQL & " ,PGMID   = '" & Replace(mstrPGMID, "'", "''") & "'"
         mstrSQL = mstrSQL & " ,TNMTNO  = " & mintTNMTNO                          'パラメータ.担当ＣＤ
         mstrSQL += " WHERE "

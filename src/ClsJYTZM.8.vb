@@ -193,9 +193,10 @@ Partial Public Class ClsJYTZM
 
         'システム項目
         mstrSQL = mstrSQL + " ,HENDATE    = " + Format$(Now, "yyyyMMdd")
-        ' KOSDATE and KOSTIME come from separate reads of Now.
-        mstrSQL = mstrSQL + " ,KOSDATE    = " + Format$(Now, "yyyyMMdd")
-        mstrSQL = mstrSQL + " ,KOSTIME    = " + Format$(Now, "HHmmss")
+        ' KOSDATE and KOSTIME come from one read of Now.
+        Dim dtmNow As Date = Now
+        mstrSQL = mstrSQL + " ,KOSDATE    = " + Format$(dtmNow, "yyyyMMdd")
+        mstrSQL = mstrSQL + " ,KOSTIME    = " + Format$(dtmNow, "HHmmss")
         mstrSQL = mstrSQL + " ,TNMTNO     = " & mintTNMTNO
         mstrSQL = mstrSQL + " ,PGMID      = '" & mstrPGMID & "'"
 
@@ -233,8 +234,9 @@ Partial Public Class ClsJYTZM
         ' Marks rows as deleted by writing today's date as an 8-digit yyyyMMdd number. Once it is
         ' nonzero, the row drops out of every DELDATE = 0 filter in this class.
         mstrSQL = mstrSQL + "  DELDATE    = " + Format$(Now, "yyyyMMdd")
-        mstrSQL = mstrSQL + " ,KOSDATE    = " + Format$(Now, "yyyyMMdd")
-        mstrSQL = mstrSQL + " ,KOSTIME    = " + Format$(Now, "HHmmss")
+        Dim dtmNow As Date = Now
+        mstrSQL = mstrSQL + " ,KOSDATE    = " + Format$(dtmNow, "yyyyMMdd")
+        mstrSQL = mstrSQL + " ,KOSTIME    = " + Format$(dtmNow, "HHmmss")
         mstrSQL = mstrSQL + " ,TNMTNO     = " & mintTNMTNO
         mstrSQL = mstrSQL + " ,PGMID      = '" & mstrPGMID & "'"
 

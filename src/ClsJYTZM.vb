@@ -663,9 +663,9 @@ Partial Public Class ClsJYTZM
                 result = cmd.ExecuteScalar
             End Using
         Catch ex As Exception
-            ' On failure the error is only logged and 0 is returned, the same as when there
-            ' are no lines.
+            ' On failure the error is logged and -1 is returned, as the class's counts do.
             mobjcommDB.psbログ出力ERR(C_PGMID, strSQL, Nothing)
+            result = -1
         End Try
 
         Return result

@@ -312,10 +312,9 @@ Partial Public Class ClsJYTZM
         mstrSQL += " ,0 "
         mstrSQL += " ,0 "
         '更新時間
-        mstrSQL += " , " & Format(Now, "yyyyMMdd")
-        ' Now is read separately for each date and time column. A call that runs across midnight
-        ' can store KOSDATE from one day and KOSTIME from the next, such as 000000.
-        mstrSQL += " , " & Format(Now, "HHmmss")
+        Dim dtmNow As Date = Now
+        mstrSQL += " , " & Format(dtmNow, "yyyyMMdd")
+        mstrSQL += " , " & Format(dtmNow, "HHmmss")
 
         ' The terminal number and program ID come from class fields, so they must be set before
         ' this runs. They are the same for every line.
