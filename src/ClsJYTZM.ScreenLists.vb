@@ -302,7 +302,7 @@ Partial Public Class ClsJYTZM
         mstrSQL = mstrSQL & "  ENDFLAG  = 1 "                   ' // 印字済みＦ
         ' Stamps today as an eight-digit yyyyMMdd number. A non-zero DCSVDATE together with
         ' ENDFLAG 1 and KOSU 0 takes the line out of the open-line queries.
-        mstrSQL = mstrSQL & " ,DCSVDATE = " & CStr(CInt(Format(Now, "yyyyMMdd")))    '発注データ作成日付 
+        mstrSQL = mstrSQL & " ,DCSVDATE = " & Format(Now, "yyyyMMdd")    '発注データ作成日付 
         mstrSQL = mstrSQL & " ,KOSU     = 0 "
         mstrSQL = mstrSQL & " ,HENDATE = " & Format(Now, "yyyyMMdd")
         Dim dtmNow As Date = Now
@@ -310,7 +310,7 @@ Partial Public Class ClsJYTZM
         mstrSQL = mstrSQL & " ,KOSTIME = " & Format(dtmNow, "HHmmss")
         ' Single quotes in the program ID are doubled, so the value stays one SQL string literal.
         mstrSQL = mstrSQL & " ,PGMID   = '" & Replace(mstrPGMID, "'", "''") & "'"
-        mstrSQL = mstrSQL & " ,TNMTNO  = " & CStr(mintTNMTNO)
+        mstrSQL = mstrSQL & " ,TNMTNO  = " & mintTNMTNO
         mstrSQL = mstrSQL & " WHERE "
         mstrSQL = mstrSQL & "       KAISYA = " & mintKaisya
         mstrSQL = mstrSQL & "   AND S_DATE = " & mudtKey.intS_DATE
@@ -413,14 +413,14 @@ Partial Public Class ClsJYTZM
         FncJYTZM_EDATE_UP = True
 
         mstrSQL = " UPDATE JYTZM SET "
-        mstrSQL = mstrSQL & " NCSVDATE = " & CStr(intDDate)
-        mstrSQL = mstrSQL & " ,NODATE = " & CStr(intNODate)
+        mstrSQL = mstrSQL & " NCSVDATE = " & intDDate
+        mstrSQL = mstrSQL & " ,NODATE = " & intNODate
         mstrSQL = mstrSQL & " ,HENDATE = " & Format(Now, "yyyyMMdd")
         Dim dtmNow As Date = Now
         mstrSQL = mstrSQL & " ,KOSDATE = " & Format(dtmNow, "yyyyMMdd")
         mstrSQL = mstrSQL & " ,KOSTIME = " & Format(dtmNow, "HHmmss")
         mstrSQL = mstrSQL & " ,PGMID   = '" & Replace(mstrPGMID, "'", "''") & "'"
-        mstrSQL = mstrSQL & " ,TNMTNO  = " & CStr(mintTNMTNO)
+        mstrSQL = mstrSQL & " ,TNMTNO  = " & mintTNMTNO
         mstrSQL = mstrSQL & " WHERE "
         mstrSQL = mstrSQL & "       KAISYA = " & mintKaisya
         mstrSQL = mstrSQL & "   AND S_DATE = " & mudtKey.intS_DATE

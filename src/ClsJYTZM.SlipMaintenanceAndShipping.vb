@@ -437,8 +437,8 @@ Partial Public Class ClsJYTZM
         mstrSQL = mstrSQL & " ,MIXANBN = " & CInt(Row("TADATE"))
         If CInt(Row("DELGO")) = 1 Then
             ' Format(Now, ...) reads the clock on its own. Around midnight DCSVDATE can come from
-            ' another day than KOSDATE. yyyyMMdd is eight digits and fits in Integer.
-            mstrSQL = mstrSQL & " ,DCSVDATE = " & CInt(Format(Now, "yyyyMMdd"))
+            ' another day than KOSDATE.
+            mstrSQL = mstrSQL & " ,DCSVDATE = " & Format(Now, "yyyyMMdd")
             mstrSQL = mstrSQL & " ,ENDFLAG = 1 "
         End If
 
