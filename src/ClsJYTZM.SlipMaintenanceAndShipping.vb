@@ -108,26 +108,26 @@ Partial Public Class ClsJYTZM
 
         FncJYTZM_Update_Syori_Main = True
 
-        Dim lngcnt As Integer                                                   'ループカウンタ
+        Dim intLine As Integer                                                  'ループカウンタ
 
         ' Sized 0 to 1000 on every run, which also clears earlier values. An update at an mudtM
         ' index above 1000 fails on the store in FncJYTZM_Update_SUB.
         ReDim mintudtGyo(1000)
 
         '********************** 各行に対して更新を行う処理*********************
-        For lngcnt = 1 To mintM_udt_Max
+        For intLine = 1 To mintM_udt_Max
 
             '更新処理
-            If mudtM(lngcnt).intGYO > 0 Then
+            If mudtM(intLine).intGYO > 0 Then
                 ' Lines with intGYO > 0 already exist and are updated or deleted by intchkDelete.
                 ' Lines with intGYO <= 0 are new. A new line marked deleted is skipped and never
                 ' written.
-                If mudtM(lngcnt).intchkDelete = 0 Then
+                If mudtM(intLine).intchkDelete = 0 Then
                     '新規データ以外は行数をクリア
 
-                    mudtM(lngcnt).intBGYO = 0
+                    mudtM(intLine).intBGYO = 0
 
-                    If FncJYTZM_Update_SUB(lngcnt) = True Then
+                    If FncJYTZM_Update_SUB(intLine) = True Then
 
                     Else
 
@@ -139,7 +139,7 @@ Partial Public Class ClsJYTZM
 
                 Else
 
-                    If FncJYTZM_Delete_SUB(lngcnt) = True Then
+                    If FncJYTZM_Delete_SUB(intLine) = True Then
 
                     Else
 
@@ -150,17 +150,17 @@ Partial Public Class ClsJYTZM
                 End If
             Else
                 '追加処理
-                If mudtM(lngcnt).intchkDelete = 0 Then
+                If mudtM(intLine).intchkDelete = 0 Then
 
                     ' New lines are numbered after mintLast_GYO. This method increments it but
                     ' never sets its start. If it is 5, two new lines get GYO 6 and 7.
                     mintLast_GYO = mintLast_GYO + 1
                    
                     '新規データ以外は行数をクリア
-                    mudtM(lngcnt).intGYO = mintLast_GYO
-                    mudtM(lngcnt).intBGYO = 0
+                    mudtM(intLine).intGYO = mintLast_GYO
+                    mudtM(intLine).intBGYO = 0
 
-                    If FncJYTZM_Insert_SUB(lngcnt) = True Then
+                    If FncJYTZM_Insert_SUB(intLine) = True Then
 
                     Else
 
