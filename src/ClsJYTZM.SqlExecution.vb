@@ -309,8 +309,6 @@ Partial Public Class ClsJYTZM
     ''' ----------------------------------------------------------------
     Public Function FncSQL_Write_Exec_No() As Boolean
 
-        Dim intRtn As Integer
-
         Try
             ' The command joins mtrnOracle, so nothing written here is final until the owner of
             ' the transaction commits it.
@@ -323,7 +321,7 @@ Partial Public Class ClsJYTZM
 
             ' The affected-row count is not checked. A statement that matches no row still returns
             ' True.
-            intRtn = mcmdMate.ExecuteNonQuery
+            mcmdMate.ExecuteNonQuery()
             FncSQL_Write_Exec_No = True
 
             Exit Function
