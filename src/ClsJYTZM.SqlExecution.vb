@@ -401,24 +401,24 @@ Partial Public Class ClsJYTZM
 
         FncJYTZM_Insert_Syori_Main = True
 
-        Dim Gyo As Integer
+        Dim intLine As Integer
 
         ReDim mintudtGyo(1000)
 
         ' mudtM is read from index 1, and index 0 is never used here.
-        For Gyo = 1 To mintM_udt_Max
+        For intLine = 1 To mintM_udt_Max
             ' Lines flagged in intchkDelete are skipped and do not use up a line number.
-            If mudtM(Gyo).intchkDelete = 0 Then
+            If mudtM(intLine).intchkDelete = 0 Then
                 ' mintLast_GYO is not reset here, so numbering continues from its current value.
                 ' For example, if it holds 3, two live lines get 4 and 5.
                 mintLast_GYO = mintLast_GYO + 1
                 ' When mblnInsertItemGyo is True, the caller's intGYO is kept, but mintLast_GYO
                 ' still advances.
                 If mblnInsertItemGyo = False Then
-                    mudtM(Gyo).intGYO = mintLast_GYO
+                    mudtM(intLine).intGYO = mintLast_GYO
                 End If
-                mudtM(Gyo).intBGYO = 0
-                If FncJYTZM_Insert_SUB(Gyo) Then
+                mudtM(intLine).intBGYO = 0
+                If FncJYTZM_Insert_SUB(intLine) Then
 
                 Else
                     ' Stops at the first failure. The rollback in FncSQL_Write_Exec_No has already
